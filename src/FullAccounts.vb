@@ -156,6 +156,8 @@ Class FullAccounts
                 End If
             Next
         Catch ex As Exception
+            ' A load that fails part way leaves Records empty too, not holding some of the week.
+            Records.Clear()
             MessageBox.Show(ex.ToString)
         Finally
             ' This runs on every exit, including the early Exit Sub paths, so the wait cursor is

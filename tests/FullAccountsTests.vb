@@ -86,11 +86,18 @@ Public Class FullAccountsTests
     End Sub
 
     <Fact>
-    Public Sub AnEmptyWeekShowsAMessageAndLeavesNoRecords()
+    Public Sub AnEmptyOrFailedWeekShowsAMessageAndLeavesNoRecords()
         Seed()
         Dim accounts = Load(#2026-11-25#)
 
         Assert.Equal(1, BoxesShown)
+        Assert.Empty(accounts.RecordsList)
+        ' Gamma's line, with no charge rate, comes after the good ones and fails the load.
+        Run("INSERT INTO Contracts2 (ContractId, CompanyName, OperativeId) VALUES ('C3', 'Gamma', 'W2'); " &
+            "INSERT INTO TimeRegister (ContractId, OperativeId, StartTime, UnitsWorked) VALUES ('C3', 'W2', '2026-12-08 00:00:00', 1)")
+        accounts = Load(#2026-12-13#)
+
+        Assert.Equal(2, BoxesShown)
         Assert.Empty(accounts.RecordsList)
     End Sub
 End Class
